@@ -107,8 +107,67 @@ namespace BraveRel
         lastConstant = 4
     }
 
+    /// <summary>
+    /// The operators of the parser. Each ordinal plus one indexes COperator.kPriorityArray, so
+    /// the values are fixed: ^ (14), unary - and ~ (13), * / (11), + - (10), &lt; &gt; &lt;= &gt;= = &lt;&gt; (9),
+    /// == != (8).
+    /// </summary>
+    internal enum OperatorType
+    {
+        noOperator = -1,
+        powerOperator,
+        addOperator = 2,
+        subtractOperator,
+        multiplyOperator,
+        divideOperator,
+        isLessThanOperator = 8,
+        isGreaterThanOperator,
+        isLessThanOrEqualToOperator,
+        isGreaterThanOrEqualToOperator,
+        isEqualToOperator,
+        isNotEqualToOperator,
+        isBasicEqualToOperator,
+        isBasicNotEqualToOperator,
+        unaryMinusOperator = 18,
+        bitwiseCompliment = 21
+    }
+
 
     #region Exceptions
+
+    /// <summary>
+    /// Thrown by Parse for an expression it cannot read. InvalidCharacterPosition is the 0-based
+    /// index of the faulty character, or -1 where no single character is at fault.
+    /// </summary>
+    public class ParseException : Exception
+    {
+        public ParseException(string message, int position) : base(message)
+        {
+            InvalidCharacterPosition = position;
+        }
+
+        public int InvalidCharacterPosition { get; }
+    }
+
+    /// <summary>
+    /// Thrown by Evaluate and EvaluateEx when a parsed expression cannot be computed.
+    /// </summary>
+    public class EvaluateException : Exception
+    {
+        public EvaluateException(string message) : base(message)
+        {
+        }
+    }
+
+    /// <summary>
+    /// Thrown for a division by zero while BraveRelion.ThrowEvaluationExceptions is set.
+    /// </summary>
+    public class DivisionByZeroException : EvaluateException
+    {
+        public DivisionByZeroException() : base("Division by zero.")
+        {
+        }
+    }
 
     /// <summary>
     /// This evaluation exception is to tell you that the calculation is about datetime but not permitted - BraveRel
@@ -577,6 +636,138 @@ namespace BraveRel
             // example, 2.7 becomes 2 and then -3, and -2.7 becomes -2 and then 1. The long result
             // is widened back to double, so results past 2^53 lose precision.
             return ~(long)Values[0];
+        }
+    }
+
+    /// <summary>
+    /// The addition operator.
+    /// </summary>
+    internal class AddOperator : COperator
+    {
+        internal override OperatorType GetOperatorType()
+        {
+            return OperatorType.addOperator;
+        }
+
+        public override string Name
+        {
+            get
+            {
+                return "+";
+            }
+        }
+
+        public override double Evaluate(params double[] Values)
+        {
+            return Values[0] + Values[1];
+        }
+    }
+
+    /// <summary>
+    /// The subtraction operator.
+    /// </summary>
+    internal class SubtractOperator : COperator
+    {
+        internal override OperatorType GetOperatorType()
+        {
+            return OperatorType.subtractOperator;
+        }
+
+        public override string Name
+        {
+            get
+            {
+                return "-";
+            }
+        }
+
+        public override double Evaluate(params double[] Values)
+        {
+            return Values[0] - Values[1];
+        }
+    }
+
+    /// <summary>
+    /// The multiplication operator, also standing between two operands under implicit
+    /// multiplication.
+    /// </summary>
+    internal class MultiplyOperator : COperator
+    {
+        internal override OperatorType GetOperatorType()
+        {
+            return OperatorType.multiplyOperator;
+        }
+
+        public override string Name
+        {
+            get
+            {
+                return "*";
+            }
+        }
+
+        public override double Evaluate(params double[] Values)
+        {
+            return Values[0] * Values[1];
+        }
+    }
+
+    /// <summary>
+    /// The division operator. A zero divisor throws only while ThrowEvaluationExceptions is set;
+    /// otherwise the result is an infinity or NaN.
+    /// </summary>
+    internal class DivideOperator : COperator
+    {
+        internal override OperatorType GetOperatorType()
+        {
+            return OperatorType.divideOperator;
+        }
+
+        public override string Name
+        {
+            get
+            {
+                return "/";
+            }
+        }
+
+        public override double Evaluate(params double[] Values)
+        {
+            if (BraveRelion.ThrowEvaluationExceptions && Values[1] == 0)
+                throw new DivisionByZeroException();
+            return Values[0] / Values[1];
+        }
+    }
+
+    /// <summary>
+    /// The unary minus, applicable for 1 operand after this operator.
+    /// </summary>
+    internal class UnaryMinusOperator : COperator
+    {
+        internal override OperatorType GetOperatorType()
+        {
+            return OperatorType.unaryMinusOperator;
+        }
+
+        public override string Name
+        {
+            get
+            {
+                return "-";
+            }
+        }
+
+        public override byte OperandsSupported
+        {
+            get
+            {
+                return 1;
+            }
+        }
+
+        public override double Evaluate(params double[] Values)
+        {
+            return -Values[0];
         }
     }
 
