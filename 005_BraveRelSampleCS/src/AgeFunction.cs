@@ -28,7 +28,7 @@ namespace BraveRelSampleCS
 		{
             // Only the first type is checked; the argument count is limited separately by
             // MultArgsSupported.
-            return Types[0] == OperandType.Date;
+            return Types[0] == OperandType.DateTime;
 		}
 
         /// <summary>

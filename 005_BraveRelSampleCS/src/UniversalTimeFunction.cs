@@ -27,7 +27,7 @@ namespace BraveRelSampleCS
             {
                 // Declaring Date lets the result be passed to date functions such as Datediff and
                 // lets it pass Age's Date check.
-                return OperandType.Date;
+                return OperandType.DateTime;
             }
         }
 
@@ -38,7 +38,7 @@ namespace BraveRelSampleCS
         /// <returns>true if arguments are valid otherwise false</returns>
         public override bool Validate(params OperandType[] Types)
         {
-            return Types[0] == OperandType.Date;
+            return Types[0] == OperandType.DateTime;
         }
 
         /// <summary>

@@ -10,7 +10,7 @@ Public Class AgeFunction
        End Property
 
        Public Overloads Overrides Function Validate(ByVal ParamArray Types() As OperandType) As Boolean
-           Return Types(0) = OperandType.VariantDate
+           Return Types(0) = OperandType.DateTime
        End Function
 
        Public Overloads Overrides Function Evaluate(ByVal ParamArray Values() As Double) As Double

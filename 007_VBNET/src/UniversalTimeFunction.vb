@@ -15,12 +15,12 @@ Public Class UniversalTimeFunction
 	''' </summary>
 	Public Overrides ReadOnly Property ReturnType() As OperandType
 		Get
-			Return OperandType.VariantDate
+			Return OperandType.DateTime
 		End Get
 	End Property
 
        Public Overloads Overrides Function Validate(ByVal ParamArray Types() As OperandType) As Boolean
-           Return Types(0) = OperandType.VariantDate
+           Return Types(0) = OperandType.DateTime
        End Function
 
        Public Overloads Overrides Function Evaluate(ByVal ParamArray Values() As Double) As Double
