@@ -27,7 +27,7 @@ namespace BraveRel
         private static readonly CConstant[] s_aConstants = { new PiConstant(), new EConstant(), new TrueConstant(), new FalseConstant() };
         private static readonly Random s_oRandom = new Random();
 
-        // Indexed by FunctionType ordinal.
+        // The names in the order of FunctionType, so that name i maps to ordinal i.
         private static readonly Dictionary<string, FunctionType> s_oFunctions =
             ("abs acos acot acsc asec asin atan ceiling cos cosh cot coth csc csch exp floor iif ln log log10 max min neg " +
              "power random round sec sech sin sinh sqrt sum tan tanh now today year month day weekday hour minute second " +
@@ -67,9 +67,8 @@ namespace BraveRel
         /// </summary>
         public string[] Parse(string expression)
         {
-            m_oNames = new Dictionary<string, int>(StringComparer.OrdinalIgnoreCase);
+            BeginNames(0);
             m_aDetected = new List<string>();
-            m_nVariables = 0;
             Compile(expression);
             return m_aDetected.ToArray();
         }
@@ -202,7 +201,7 @@ namespace BraveRel
                 m_nPos += nLength;
                 // ^ groups from the right, the others from the left.
                 Node oRight = ParseBinary(oOperator.GetOperatorType() == OperatorType.powerOperator ? nPriority : nPriority + 1);
-                oLeft = new OperatorNode(oOperator, nPos, new[] { oLeft, oRight });
+                oLeft = Operation(oOperator, nPos, oLeft, oRight);
             }
         }
 
@@ -214,7 +213,7 @@ namespace BraveRel
             if (oOperator == null)
                 return ParsePrimary();
             m_nPos += oOperator.Name.Length;
-            return new OperatorNode(oOperator, nPos, new[] { ParseBinary(oOperator.GetPriority()) });
+            return Operation(oOperator, nPos, ParseBinary(oOperator.GetPriority()));
         }
 
         private Node ParsePrimary()
@@ -257,7 +256,10 @@ namespace BraveRel
             }
             if (Peek(0) == '.')
                 throw Unexpected(m_nPos);
-            return new ValueNode(double.Parse(m_sText.Substring(nStart, m_nPos - nStart), NumberStyles.Float, CultureInfo.InvariantCulture), OperandType.Numeric, nStart);
+            double dValue;
+            if (!double.TryParse(m_sText.Substring(nStart, m_nPos - nStart), NumberStyles.Float, CultureInfo.InvariantCulture, out dValue))
+                throw new ParseException("The number is out of range.", nStart);
+            return new ValueNode(dValue, OperandType.Numeric);
         }
 
         private Node ParseDate()
@@ -270,7 +272,7 @@ namespace BraveRel
             if (!DateTime.TryParse(m_sText.Substring(nStart + 1, nEnd - nStart - 1), CultureInfo.InvariantCulture, DateTimeStyles.None, out dtValue))
                 throw new ParseException("Invalid date.", nStart);
             m_nPos = nEnd + 1;
-            return new ValueNode(dtValue.Ticks, OperandType.DateTime, nStart);
+            return new ValueNode(dtValue.Ticks, OperandType.DateTime);
         }
 
         private Node ParseName()
@@ -292,11 +294,11 @@ namespace BraveRel
             }
             int nIndex;
             if (m_oNames.TryGetValue(sName, out nIndex))
-                return new VariableNode(nIndex, nStart);
+                return new VariableNode(nIndex);
             foreach (CConstant oConstant in s_aConstants)
             {
                 if (string.Equals(oConstant.Name, sName, StringComparison.OrdinalIgnoreCase))
-                    return new ValueNode(oConstant.Value, OperandType.Numeric, nStart);
+                    return new ValueNode(oConstant.Value, OperandType.Numeric);
             }
             if (bFunction || FindUserFunction(sName) != null)
                 throw new ParseException("The function '" + sName + "' needs its arguments in parentheses.", nStart);
@@ -304,7 +306,7 @@ namespace BraveRel
                 throw new ParseException("Unknown name '" + sName + "'.", nStart);
             m_oNames.Add(sName, m_nVariables);
             m_aDetected.Add(sName);
-            return new VariableNode(m_nVariables++, nStart);
+            return new VariableNode(m_nVariables++);
         }
 
         private Node ParseFunction(string name, int position, FunctionType type, CFunction function)
@@ -327,7 +329,12 @@ namespace BraveRel
                 throw new ParseException("The function '" + name + "' does not take " + nCount + " argument(s).", position);
             if (function == null)
                 return new FunctionNode(type, name, position, aArguments.ToArray());
-            return new UserFunctionNode(function, position, aArguments.ToArray());
+            return new CallNode(name, position, aArguments.ToArray(), function.Evaluate, function.Validate, function.ReturnType);
+        }
+
+        private static Node Operation(COperator op, int position, params Node[] operands)
+        {
+            return new CallNode(op.Name, position, operands, op.Evaluate, op.Validate, OperandType.Numeric);
         }
 
         /// <summary>
@@ -440,13 +447,18 @@ namespace BraveRel
             }
         }
 
-        private static OperandType ArgumentType(FunctionType type, int index)
+        private static bool ArgumentsFit(FunctionType type, OperandType[] types)
         {
-            bool bDate = (type >= FunctionType.yearFunction && type <= FunctionType.secondFunction)
-                || (type == FunctionType.dateAddFunction && index == 2)
-                || (type == FunctionType.dateDiffFunction && index > 0)
-                || (type == FunctionType.datePartFunction && index == 1);
-            return bDate ? OperandType.DateTime : OperandType.Numeric;
+            for (int Index = 0; Index < types.Length; Index++)
+            {
+                bool bDate = (type >= FunctionType.yearFunction && type <= FunctionType.secondFunction)
+                    || (type == FunctionType.dateAddFunction && Index == 2)
+                    || (type == FunctionType.dateDiffFunction && Index > 0)
+                    || (type == FunctionType.datePartFunction && Index == 1);
+                if (types[Index] != (bDate ? OperandType.DateTime : OperandType.Numeric))
+                    return false;
+            }
+            return true;
         }
 
         private static OperandType ResultType(FunctionType type)
@@ -533,7 +545,6 @@ namespace BraveRel
         /// </summary>
         private abstract class Node
         {
-            internal int Position;
             internal abstract double Eval(double[] values);
             internal abstract OperandType? Check(OperandType[] types);
         }
@@ -543,11 +554,10 @@ namespace BraveRel
             private readonly double m_dValue;
             private readonly OperandType m_eType;
 
-            internal ValueNode(double value, OperandType type, int position)
+            internal ValueNode(double value, OperandType type)
             {
                 m_dValue = value;
                 m_eType = type;
-                Position = position;
             }
 
             internal override double Eval(double[] values)
@@ -565,10 +575,9 @@ namespace BraveRel
         {
             private readonly int m_nIndex;
 
-            internal VariableNode(int index, int position)
+            internal VariableNode(int index)
             {
                 m_nIndex = index;
-                Position = position;
             }
 
             internal override double Eval(double[] values)
@@ -583,22 +592,42 @@ namespace BraveRel
         }
 
         /// <summary>
-        /// An operator or a function with its operands; the buffers are reused at each evaluation.
+        /// An operator or a function with its operands, computed and validated through the given
+        /// delegates; the buffers are reused at each evaluation.
         /// </summary>
-        private abstract class CallNode : Node
+        private class CallNode : Node
         {
             private readonly Node[] m_aArguments;
+            private readonly Func<double[], double> m_fEvaluate;
+            private readonly Func<OperandType[], bool> m_fValidate;
+            private readonly OperandType m_eReturnType;
+            private readonly int m_nPosition;
+            private readonly double[] m_aValues;
             protected readonly string m_sName;
-            protected readonly double[] m_aValues;
             protected readonly OperandType[] m_aTypes;
 
-            protected CallNode(string name, int position, Node[] arguments)
+            internal CallNode(string name, int position, Node[] arguments, Func<double[], double> evaluate, Func<OperandType[], bool> validate, OperandType returnType)
             {
                 m_sName = name;
-                Position = position;
+                m_nPosition = position;
                 m_aArguments = arguments;
+                m_fEvaluate = evaluate;
+                m_fValidate = validate;
+                m_eReturnType = returnType;
                 m_aValues = new double[arguments.Length];
                 m_aTypes = new OperandType[arguments.Length];
+            }
+
+            internal override double Eval(double[] values)
+            {
+                return m_fEvaluate(EvalArguments(values));
+            }
+
+            internal override OperandType? Check(OperandType[] types)
+            {
+                if (CheckArguments(types) && !m_fValidate(m_aTypes))
+                    Refuse(types);
+                return m_eReturnType;
             }
 
             protected double[] EvalArguments(double[] values)
@@ -627,52 +656,8 @@ namespace BraveRel
             {
                 string sMessage = "'" + m_sName + "' does not take operands of the types " + string.Join(", ", m_aTypes) + ".";
                 if (types == null)
-                    throw new ParseException(sMessage, Position);
+                    throw new ParseException(sMessage, m_nPosition);
                 throw new EvaluateException(sMessage);
-            }
-        }
-
-        private class OperatorNode : CallNode
-        {
-            private readonly COperator m_oOperator;
-
-            internal OperatorNode(COperator op, int position, Node[] operands) : base(op.Name, position, operands)
-            {
-                m_oOperator = op;
-            }
-
-            internal override double Eval(double[] values)
-            {
-                return m_oOperator.Evaluate(EvalArguments(values));
-            }
-
-            internal override OperandType? Check(OperandType[] types)
-            {
-                if (CheckArguments(types) && !m_oOperator.Validate(m_aTypes))
-                    Refuse(types);
-                return OperandType.Numeric;
-            }
-        }
-
-        private class UserFunctionNode : CallNode
-        {
-            private readonly CFunction m_oFunction;
-
-            internal UserFunctionNode(CFunction function, int position, Node[] arguments) : base(function.Name, position, arguments)
-            {
-                m_oFunction = function;
-            }
-
-            internal override double Eval(double[] values)
-            {
-                return m_oFunction.Evaluate(EvalArguments(values));
-            }
-
-            internal override OperandType? Check(OperandType[] types)
-            {
-                if (CheckArguments(types) && !m_oFunction.Validate(m_aTypes))
-                    Refuse(types);
-                return m_oFunction.ReturnType;
             }
         }
 
@@ -680,7 +665,8 @@ namespace BraveRel
         {
             private readonly FunctionType m_eFunction;
 
-            internal FunctionNode(FunctionType function, string name, int position, Node[] arguments) : base(name, position, arguments)
+            internal FunctionNode(FunctionType function, string name, int position, Node[] arguments)
+                : base(name, position, arguments, null, Types => ArgumentsFit(function, Types), ResultType(function))
             {
                 m_eFunction = function;
             }
@@ -701,20 +687,13 @@ namespace BraveRel
 
             internal override OperandType? Check(OperandType[] types)
             {
+                if (m_eFunction != FunctionType.iifFunction)
+                    return base.Check(types);
+                // iif gives the type of its two choices, which must agree.
                 bool bKnown = CheckArguments(types);
-                if (m_eFunction == FunctionType.iifFunction)
-                {
-                    // iif gives the type of its two choices, which must agree.
-                    if (bKnown && (m_aTypes[0] != OperandType.Numeric || m_aTypes[1] != m_aTypes[2]))
-                        Refuse(types);
-                    return bKnown ? m_aTypes[1] : (OperandType?)null;
-                }
-                for (int Index = 0; bKnown && Index < m_aTypes.Length; Index++)
-                {
-                    if (m_aTypes[Index] != ArgumentType(m_eFunction, Index))
-                        Refuse(types);
-                }
-                return ResultType(m_eFunction);
+                if (bKnown && (m_aTypes[0] != OperandType.Numeric || m_aTypes[1] != m_aTypes[2]))
+                    Refuse(types);
+                return bKnown ? m_aTypes[1] : (OperandType?)null;
             }
         }
 

@@ -77,6 +77,7 @@ public class ParserTests
     [InlineData("x1 + foo", 5)]
     [InlineData("x1 $ 2", 3)]
     [InlineData("1.2.3", 3)]
+    [InlineData("2 * 1e999", 4)]
     [InlineData("sqrt x1", 0)]
     [InlineData("(x1 + (2)", 0)]
     [InlineData("max(1;2)", 5)]
