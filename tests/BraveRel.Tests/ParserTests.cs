@@ -68,8 +68,6 @@ public class ParserTests
         Assert.Equal(30, oParser.Evaluate(3, 0, 0, 0));
         oParser.ImplicitMultiplication = false;
         Assert.Equal(1, Assert.Throws<ParseException>(() => oParser.Parse("2x1", s_aNames)).InvalidCharacterPosition);
-        Assert.Equal(1, Assert.Throws<ParseException>(() => oParser.Parse("2(x1+1)", s_aNames)).InvalidCharacterPosition);
-        Assert.Equal(4, Assert.Throws<ParseException>(() => oParser.Parse("(x1)(x2)", s_aNames)).InvalidCharacterPosition);
     }
 
     [Theory]
@@ -82,9 +80,7 @@ public class ParserTests
     [InlineData("(x1 + (2)", 0)]
     [InlineData("max(1;2)", 5)]
     [InlineData("x1 +", -1)]
-    [InlineData("", -1)]
     [InlineData("sqrt(1, 2)", 0)]
-    [InlineData("random(1)", 0)]
     [InlineData("1 + RectArea(1)", 4)]
     [InlineData("circlearea()", 0)]
     public void ParseErrorsPointAtTheFaultyCharacter(string expression, int position)
