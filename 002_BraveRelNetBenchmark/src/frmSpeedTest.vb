@@ -83,7 +83,15 @@ Public Class frmSpeedTest
         Dim lNValue As Long
 
         'Get specified number of iterations
-        Dim lIter As Long = CLng(Trim(Me.txtIterations.Text))
+        Dim lIter As Long
+        Try
+            lIter = CLng(Trim(Me.txtIterations.Text))
+        Catch ex As Exception
+            ' Nothing ran, so the caller shows Stopped and enables the controls again.
+            MsgBox(ex.Message)
+            m_bStopped = True
+            Exit Sub
+        End Try
         Dim sVarNames() As String
         Dim sVarDefs(,) As String
         ' The variable count must cover every x name the expression uses. It is set to 4 in Load.
@@ -132,6 +140,10 @@ Public Class frmSpeedTest
             End If
         Catch ex As ParseException
             MsgBox(ex.Message & IIf(ex.InvalidCharacterPosition > -1, vbCrLf & "Character position: " & ex.InvalidCharacterPosition.ToString, ""))
+            ' Nothing ran, so the caller shows Stopped. The expression box is enabled first so that it
+            ' can take the focus.
+            m_bStopped = True
+            UpdateButtons(False)
             Me.txtExpression.Focus()
             ' A position of -1 means no character was identified, so the caret is left where it
             ' is.
@@ -161,7 +173,8 @@ Public Class frmSpeedTest
                 tStart = Now()
 
                 'Create functions
-                If bUserFunctions Then
+                ' Only a new instance lacks them; the kept instance has had them since before the loop.
+                If bUserFunctions AndAlso bCreate Then
                     cFunc = New CircleAreaFunction()
                     m_cParser.UserFunctions.Add(cFunc)
                     cFunc = New RectAreaFunction()

@@ -289,12 +289,12 @@ public class frmSample : System.Windows.Forms.Form
 			// Sized to every detected variable, but only the first four get values from the boxes;
 			// with five variables the fifth is evaluated as 0.0.
 			oValues = new double[m_oVariables.Length];
-			for (int i = 0; i < Math.Min(m_oVariables.Length, txtX.Length); i++)
-			{
-				oValues[i] = Convert.ToDouble(txtX[i].Text);
-			}
 			try
 			{
+				for (int i = 0; i < Math.Min(m_oVariables.Length, txtX.Length); i++)
+				{
+					oValues[i] = Convert.ToDouble(txtX[i].Text);
+				}
 				txtResult.Text = m_cParser.Evaluate(oValues).ToString();
 			}
 			catch(BraveRel.EvaluateException ex)

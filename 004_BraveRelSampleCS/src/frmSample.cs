@@ -286,15 +286,15 @@ namespace BraveRelSampleCS
 			// that did not parse.
 			if (!bPError)
 			{
-				// evaluating variables 
-				m_aValues[0] = Convert.ToDouble(txtX1.Text);
-				m_aValues[1] = Convert.ToDouble(txtX2.Text);
-				m_aValues[2] = Convert.ToDouble(txtX3.Text);
-				m_aValues[3] = Convert.ToDouble(txtX4.Text);
-
-				//Evaluating expression
 				try 
 				{
+					// evaluating variables 
+					m_aValues[0] = Convert.ToDouble(txtX1.Text);
+					m_aValues[1] = Convert.ToDouble(txtX2.Text);
+					m_aValues[2] = Convert.ToDouble(txtX3.Text);
+					m_aValues[3] = Convert.ToDouble(txtX4.Text);
+
+					//Evaluating expression
 					//You can change the values of the variables as many times as you want 
 					//without calling Parse method again.
 					
@@ -308,8 +308,8 @@ namespace BraveRelSampleCS
 				}
 				catch (Exception Ex)
 				{
-					// Catches any other failure from Evaluate, such as an exception thrown inside
-					// a custom function.
+					// Catches any other failure, such as a value box that holds no number or an
+					// exception thrown inside a custom function.
 					MessageBox.Show(Ex.Message);
 				}
 			}

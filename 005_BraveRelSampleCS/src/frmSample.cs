@@ -267,16 +267,16 @@ namespace BraveRelSampleCS
             // Evaluation is skipped after a parse error so a failed parse is never evaluated.
             if (!bParseError) // if no errors evaluate expression
             {
-                // Add variables (may contain reference to outside objects).
-                m_aObjectValues[0] = Convert.ToDouble(txtX1.Text);
-                m_aObjectValues[1] = Convert.ToDouble(txtX2.Text);
-                // x3 is passed as a DateTime rather than a double so the expression can use it as
-                // a date.
-                m_aObjectValues[2] = Convert.ToDateTime(txtX3.Text);
-
-                // Evaluate expression
                 try
                 {
+                    // Add variables (may contain reference to outside objects).
+                    m_aObjectValues[0] = Convert.ToDouble(txtX1.Text);
+                    m_aObjectValues[1] = Convert.ToDouble(txtX2.Text);
+                    // x3 is passed as a DateTime rather than a double so the expression can use it as
+                    // a date.
+                    m_aObjectValues[2] = Convert.ToDateTime(txtX3.Text);
+
+                    // Evaluate expression
                     txtResult.Text = m_cParser.EvaluateEx(m_aObjectValues).ToString();
                 }
                 catch (EvaluateException ex)
@@ -285,8 +285,8 @@ namespace BraveRelSampleCS
                 }
                 catch (Exception ex)
                 {
-                    // Catches any other failure during evaluation, such as an out-of-range tick
-                    // count when rebuilding a date.
+                    // Catches any other failure, such as a value box that holds no number or date,
+                    // or an out-of-range tick count when rebuilding a date.
                     MessageBox.Show(ex.Message);
                 }
             }

@@ -80,12 +80,12 @@ Public Class frmSample
 		' Evaluate only after Parse succeeded, so a formula that failed to parse is never
 		' evaluated.
 		If bBreak = False Then
-			m_aValues(0) = txtX1.Text
-			m_aValues(1) = txtX2.Text
-			m_aValues(2) = txtX3.Text
-			m_aValues(3) = txtX4.Text
-			'Calculate the expression and display the result
 			Try
+				m_aValues(0) = txtX1.Text
+				m_aValues(1) = txtX2.Text
+				m_aValues(2) = txtX3.Text
+				m_aValues(3) = txtX4.Text
+				'Calculate the expression and display the result
 				txtResult.Text = m_cParser.Evaluate(m_aValues).ToString
 			Catch ee
 				MsgBox(ee.Message)

@@ -18,6 +18,33 @@ public class SampleFormTests
         return Find<TextBox>(form, "txtResult").Text;
     }
 
+    /// <summary>
+    /// Clicks the button while a timer closes each message box that the click opens; returns how
+    /// many it closed.
+    /// </summary>
+    internal static int ClickPastMessages(Form form, string button)
+    {
+        int nClosed = 0;
+        using (Timer oTimer = new Timer { Interval = 200 })
+        {
+            oTimer.Tick += (sender, e) =>
+            {
+                foreach (Form oOpen in Application.OpenForms)
+                {
+                    if (oOpen != form)
+                    {
+                        oOpen.Close();
+                        nClosed++;
+                        break;
+                    }
+                }
+            };
+            oTimer.Start();
+            Find<Button>(form, button).PerformClick();
+        }
+        return nClosed;
+    }
+
     [Fact]
     public void Sample003DetectsTheVariablesAndEvaluates()
     {
@@ -30,6 +57,8 @@ public class SampleFormTests
             Find<TextBox>(oForm, "txtX1").Text = "3";
             Find<TextBox>(oForm, "txtX4").Text = "5";
             Assert.Equal((3 * 2 + Math.Sqrt(3 + 5)).ToString(), Click(oForm, "btnCalculate"));
+            Find<TextBox>(oForm, "txtX2").Text = "";
+            Assert.Equal(1, ClickPastMessages(oForm, "btnCalculate"));
         }
     }
 
@@ -40,6 +69,8 @@ public class SampleFormTests
         {
             oForm.Show();
             Assert.Equal("31.9920508075689", Click(oForm, "btnCalculate"));
+            Find<TextBox>(oForm, "txtX4").Text = "four";
+            Assert.Equal(1, ClickPastMessages(oForm, "btnCalculate"));
         }
     }
 
@@ -60,6 +91,8 @@ public class SampleFormTests
         {
             oForm.Show();
             Assert.Equal(AgeAndYears(2028), Click(oForm, "btnCalculate"));
+            Find<TextBox>(oForm, "txtX3").Text = "someday";
+            Assert.Equal(1, ClickPastMessages(oForm, "btnCalculate"));
         }
     }
 }

@@ -70,14 +70,13 @@ Namespace BraveRelSampleVB_date
 
             ' Evaluation runs only after a successful parse.
             If Not bError Then
-                m_aObjectValues(0) = CDbl(txtX1.Text)
-                m_aObjectValues(1) = CDbl(txtX2.Text)
-                ' x3 is passed as a Date, not a Double, so the parser treats it as a date operand.
-                m_aObjectValues(2) = CDate(txtX3.Text)
-
-                ' Evaluate expression and catch any exceptions that may occur
-
                 Try
+                    m_aObjectValues(0) = CDbl(txtX1.Text)
+                    m_aObjectValues(1) = CDbl(txtX2.Text)
+                    ' x3 is passed as a Date, not a Double, so the parser treats it as a date operand.
+                    m_aObjectValues(2) = CDate(txtX3.Text)
+
+                    ' Evaluate expression and catch any exceptions that may occur
                     txtResult.Text = m_cParser.EvaluateEx(m_aObjectValues).ToString()
                 Catch eEvaluateException As EvaluateException
                     MsgBox(eEvaluateException.Message)
