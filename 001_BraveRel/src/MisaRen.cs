@@ -830,8 +830,7 @@ namespace BraveRel
         {
             get
             {
-                // Same double as System.Math.PI.
-                return 3.1415926535897931;
+                return System.Math.PI;
             }
         }
     }
@@ -867,8 +866,7 @@ namespace BraveRel
         {
             get
             {
-                // Same double as System.Math.E.
-                return 2.718281828459045;
+                return System.Math.E;
             }
         }
     }
