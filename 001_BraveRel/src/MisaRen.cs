@@ -256,7 +256,7 @@ namespace BraveRel
             {
                 // DateTime operands are rejected here; comparison operators override Validate to
                 // accept them.
-                if (!(Types[Index] == OperandType.Numeric))
+                if (Types[Index] != OperandType.Numeric)
                     return false;
             }
 
