@@ -75,7 +75,6 @@ Public Class frmSpeedTest
         Dim bCreate, bParse, bCalculate, bUseVariableAliases As Boolean
         Dim bUserFunctions, bTempResults As Boolean
 
-        Dim cFunc As CFunction
         Dim tStart, tEnd As Date
         Dim tSpan As TimeSpan
         Dim tTotal As TimeSpan
@@ -122,11 +121,9 @@ Public Class frmSpeedTest
 
         If bUserFunctions Then
             'Create functions
-            cFunc = New CircleAreaFunction()
             ' The functions are added before parsing so that expressions calling them can parse.
-            m_cParser.UserFunctions.Add(cFunc)
-            cFunc = New RectAreaFunction()
-            m_cParser.UserFunctions.Add(cFunc)
+            m_cParser.UserFunctions.Add(New CircleAreaFunction())
+            m_cParser.UserFunctions.Add(New RectAreaFunction())
         End If
 
         'Parse the expression
@@ -175,10 +172,8 @@ Public Class frmSpeedTest
                 'Create functions
                 ' Only a new instance lacks them; the kept instance has had them since before the loop.
                 If bUserFunctions AndAlso bCreate Then
-                    cFunc = New CircleAreaFunction()
-                    m_cParser.UserFunctions.Add(cFunc)
-                    cFunc = New RectAreaFunction()
-                    m_cParser.UserFunctions.Add(cFunc)
+                    m_cParser.UserFunctions.Add(New CircleAreaFunction())
+                    m_cParser.UserFunctions.Add(New RectAreaFunction())
                 End If
 
                 'Parse the expression
@@ -197,10 +192,8 @@ Public Class frmSpeedTest
                 If bCreate Then
                     'Create functions
                     If bUserFunctions Then
-                        cFunc = New CircleAreaFunction()
-                        m_cParser.UserFunctions.Add(cFunc)
-                        cFunc = New RectAreaFunction()
-                        m_cParser.UserFunctions.Add(cFunc)
+                        m_cParser.UserFunctions.Add(New CircleAreaFunction())
+                        m_cParser.UserFunctions.Add(New RectAreaFunction())
                     End If
 
                     'Parse the expression

@@ -224,8 +224,6 @@ namespace BraveRelSampleCS
 
 		private void frmSample_Load(object sender, System.EventArgs e)
 		{
-			BraveRel.CFunction cFunc = null;
-
 			// Both arrays and the variable names below assume exactly four variables; changing
 			// this needs matching text boxes.
 			m_lNVariablesCount = 4;
@@ -235,10 +233,8 @@ namespace BraveRelSampleCS
 			m_cParser.ImplicitMultiplication = true;
 
 			//Adding custom functions to be recognized by the parser.
-			cFunc = new CircleAreaFunction();
-			m_cParser.UserFunctions.Add(cFunc);
-			cFunc = new RectAreaFunction();
-			m_cParser.UserFunctions.Add(cFunc);		
+			m_cParser.UserFunctions.Add(new CircleAreaFunction());
+			m_cParser.UserFunctions.Add(new RectAreaFunction());
 
 			// Keep this order in step with the values filled in btnCalculate_Click: index 0 is x1
 			// from txtX1, and so on.

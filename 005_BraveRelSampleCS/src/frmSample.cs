@@ -201,7 +201,6 @@ namespace BraveRelSampleCS
 
 		private void frmSample_Load(object sender, System.EventArgs e)
 		{
-            CFunction ObjFunction = null;
             // The three arrays and the three variable names below must stay the same length and
             // order, since values are matched to names by index.
             m_lNVariablesCount = 3;
@@ -214,13 +213,11 @@ namespace BraveRelSampleCS
             m_cParser.ImplicitMultiplication = true;
 
             // Create and Add custom function to the BraveRel parser.
-            ObjFunction = new AgeFunction();
             // Custom functions must be registered before any Parse call so their names are
             // recognised.
-            m_cParser.UserFunctions.Add(ObjFunction);
+            m_cParser.UserFunctions.Add(new AgeFunction());
 
-            ObjFunction = new UniversalTimeFunction();
-            m_cParser.UserFunctions.Add(ObjFunction);
+            m_cParser.UserFunctions.Add(new UniversalTimeFunction());
             
             // Name the variables.
 			m_aVariables[0] = "x1";

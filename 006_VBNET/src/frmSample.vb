@@ -24,8 +24,6 @@ Public Class frmSample
 
 
 	Private Sub frmSample_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-		Dim parser_function As CFunction
-
 		'Initialize BraveRel.CLR 2.0 .NET parser
 		m_lNVariablesCount = 4
 		' The upper bound is count minus one, so 4 gives indices 0 to 3.
@@ -37,11 +35,9 @@ Public Class frmSample
 		m_cParser.ImplicitMultiplication = True
 
 		'Register user function 'CircleArea' and 'RectArea'
-		parser_function = New CircleAreaFunction
-		m_cParser.UserFunctions.Add(parser_function)
+		m_cParser.UserFunctions.Add(New CircleAreaFunction)
 
-		parser_function = New RectAreaFunction
-		m_cParser.UserFunctions.Add(parser_function)
+		m_cParser.UserFunctions.Add(New RectAreaFunction)
 
 		' Keep this order aligned with m_aValues, because Evaluate gets values by position and x1
 		' pairs with index 0.

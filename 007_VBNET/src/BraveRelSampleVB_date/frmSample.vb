@@ -31,17 +31,13 @@ Namespace BraveRelSampleVB_date
 
             'Add user-defined functions
 
-            Dim cFunction As CFunction
-
             ' Age function
-            cFunction = New AgeFunction
             ' Functions are registered at load, before any Parse call, so Age and ToUniversalTime
             ' resolve by name.
-            m_cParser.UserFunctions.Add(cFunction)
+            m_cParser.UserFunctions.Add(New AgeFunction)
 
             ' Universal time function
-            cFunction = New UniversalTimeFunction()
-            m_cParser.UserFunctions.Add(cFunction)
+            m_cParser.UserFunctions.Add(New UniversalTimeFunction())
 
             m_aVariables(0) = "x1"
             m_aVariables(1) = "x2"
